@@ -38,6 +38,11 @@ Public Class FormSelectParTable
         Dim tablename As String
         'assignation du nom de table
         indice = Cbxtable.SelectedIndex
+        ' SelectedIndex is -1 when no table is chosen, as in a drawing without tables.
+        If indice < 0 Then
+            MsgBox("No table selected")
+            Exit Sub
+        End If
         ' This relies on the combo items being added in the same order as scTableNames.
         tablename = scTableNames(indice)
         ' obtient l'objet Table
@@ -74,9 +79,8 @@ Public Class FormSelectParTable
             For i As Integer = 0 To scTableNames.Count - 1
                 Cbxtable.Items.Add(scTableNames(i))
             Next
-            ' Preselects the first table so that BtSelection always has an index, which requires
-            ' at least one table in the drawing.
-            Cbxtable.SelectedIndex = 0
+            ' Preselects the first table, when the drawing has one.
+            If scTableNames.Count > 0 Then Cbxtable.SelectedIndex = 0
         Catch ex As Autodesk.Gis.Map.MapException
             If ex.ErrorCode = 3 Then
                 MsgBox("Object not found shit")

@@ -50,19 +50,44 @@ Public Class PluginTests
 
     <Fact>
     Public Sub ODSelectGripsTheObjectsOfTheChosenTable()
-        Dim clicker As New Timer With {.Interval = 500}
-        AddHandler clicker.Tick,
-            Sub()
-                clicker.Stop()
-                Dim dialog As Form = Application.OpenForms("FormSelectParTable")
-                DirectCast(dialog.Controls("BtSelection"), Button).PerformClick()
-                DirectCast(dialog.Controls("BtAnnuler"), Button).PerformClick()
-            End Sub
-        clicker.Start()
-        Host.Execute("ODSelect")
+        ClickSelectionThenFin()
 
         Dim editor = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
         Assert.Equal("<Selection set: 2A 2B 2E>", editor.SelectImplied().Value.ToString())
         Assert.Contains("Sélection de 3 entités", Output.ToString())
     End Sub
+
+    <Fact>
+    Public Sub ODSelectOpensOnADrawingWithoutTables()
+        Dim drawing As String = Path.GetTempFileName()
+        File.WriteAllText(drawing, "ENTITY|2A")
+        Host.Open(drawing)
+        File.Delete(drawing)
+
+        Assert.Null(ClickSelectionThenFin())
+    End Sub
+
+    ''' <summary>
+    ''' Runs ODSelect as a user does: Sélection, then OK on the message box it may show, then Fin.
+    ''' </summary>
+    Private Function ClickSelectionThenFin() As String
+        Using clicker As New Timer With {.Interval = 500}, closer As New Timer With {.Interval = 500}
+            AddHandler closer.Tick,
+                Sub()
+                    closer.Stop()
+                    Application.OpenForms(Application.OpenForms.Count - 1).Close()
+                End Sub
+            AddHandler clicker.Tick,
+                Sub()
+                    clicker.Stop()
+                    Dim dialog As Form = Application.OpenForms("FormSelectParTable")
+                    closer.Start()
+                    DirectCast(dialog.Controls("BtSelection"), Button).PerformClick()
+                    closer.Stop()
+                    DirectCast(dialog.Controls("BtAnnuler"), Button).PerformClick()
+                End Sub
+            clicker.Start()
+            Return Host.Execute("ODSelect")
+        End Using
+    End Function
 End Class
