@@ -84,6 +84,8 @@ Public Class FormSelectParTable
         Catch ex As Autodesk.Gis.Map.MapException
             If ex.ErrorCode = 3 Then
                 MsgBox("Object not found shit")
+            Else
+                MsgBox(ex.Message)
             End If
         End Try
 
