@@ -59,8 +59,7 @@ Public Class MyCommands
             End If
             Dim args(0) As TypedValue
 
-            ' 5007 is the Lisp type code for a selection set.
-            args(0) = New TypedValue(5007, sset)
+            args(0) = New TypedValue(LispDataType.SelectionSet, sset)
 
             SelParTablelsp = New ResultBuffer(args)
 
@@ -133,7 +132,7 @@ Public Class MyCommands
             End If
             Dim args(0) As TypedValue
 
-            args(0) = New TypedValue(5007, sset)
+            args(0) = New TypedValue(LispDataType.SelectionSet, sset)
 
             SelParODValLsp = New ResultBuffer(args)
         End If
