@@ -17,10 +17,8 @@ Module Globals
     Private case_sensitive As Boolean = False
 
     Public Function GetEditor() As Editor
-        Dim ed As Editor
         ' Fails when no document is active, because MdiActiveDocument is then Nothing.
-        ed = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
-        Return ed
+        Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Editor
     End Function
     Public Sub RefreshView()
         With Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -38,14 +36,11 @@ Module Globals
         ' Get the IDs of the items and add them to the array
         Dim i As Integer
         For i = 0 To Objects.Count - 1
-            Dim newObject As DBObject = Objects(i)
             ' An object not yet added to a database contributes a null id.
-            Dim id As ObjectId = newObject.ObjectId
-            ids(i) = id
+            ids(i) = Objects(i).ObjectId
         Next
 
-        Dim sset As SelectionSet = SelectionSet.FromObjectIds(ids)
-        Return sset
+        Return SelectionSet.FromObjectIds(ids)
     End Function
     Public Function AddToSelectionSetId(ByVal ObjectIDs As ObjectIdCollection) As SelectionSet
 
@@ -55,13 +50,10 @@ Module Globals
         ' Get the IDs of the items and add them to the array
         Dim i As Integer
         For i = 0 To ObjectIDs.Count - 1
-            Dim currentid As ObjectId = ObjectIDs(i)
-            Dim id As ObjectId = currentid
-            ids(i) = id
+            ids(i) = ObjectIDs(i)
         Next
 
-        Dim sset As SelectionSet = SelectionSet.FromObjectIds(ids)
-        Return sset
+        Return SelectionSet.FromObjectIds(ids)
     End Function
     Public Property NumericFuzz() As Double
         Get
