@@ -232,7 +232,6 @@ Public Class FormSelectParTable
         oAcadObjId = Nothing
         oODTs = Nothing
         oODT = Nothing
-        oRecs = Nothing
     End Sub
 
     ''' <summary>
